@@ -31,6 +31,11 @@ Public Class JobsTests
         Return String.Join(" ", br.AttributeCollection.Select(Function(id) CType(id.GetObject(OpenMode.ForRead), AttributeReference)).Select(Function(a) a.Tag & "=" & a.TextString))
     End Function
 
+    ''' <summary>Clicks a button that the designer hides.</summary>
+    Private Shared Sub Klikni(kontrola As Object, gumb As String)
+        kontrola.GetType().GetMethod(gumb & "_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(kontrola, {Nothing, EventArgs.Empty})
+    End Sub
+
     Private Shared Sub Odaberi(red As Integer)
         mypalleteWD.DataGridView1.CurrentCell = mypalleteWD.DataGridView1.Rows(red).Cells(1)
     End Sub
@@ -124,10 +129,10 @@ Public Class JobsTests
     <Fact>
     Public Sub Form1_places_signs_along_the_axis_at_their_chainage()
         mypalleteWD.Button4.PerformClick()
-        GetType(UserControl1).GetMethod("Button3_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mypalleteWD, {Nothing, EventArgs.Empty})
+        Klikni(mypalleteWD, "Button3")
         Dim f = Application.OpenForms.OfType(Of Form1)().Single()
         Odgovori("0,0", "100,0", "100,100", "")
-        f.Button1.PerformClick()
+        Klikni(f, "Button1")
         Dim os = CType(Crtez().Last(), Polyline)
         Assert.Equal(3, os.NumberOfVertices)
         For Each red In {"120,A01,Desno,U smjeru", "260,A02,Lijevo,Suprotno", "100,A03,Desno,Prikljucak"}

@@ -71,12 +71,15 @@ Public Module Program
         Dim poslano = Core.Application.DocumentManager.MdiActiveDocument.Sent
         Dim redom As New Queue(Of String)
         Do
-            If redom.Count = 0 AndAlso poslano.Count > 0 Then red = poslano.Dequeue()
             For Each rijec In red.Split({" "c, ChrW(27)}, StringSplitOptions.RemoveEmptyEntries)
                 redom.Enqueue(rijec)
             Next
             red = ""
-            If redom.Count = 0 Then Exit Do
+            If redom.Count = 0 Then
+                If poslano.Count = 0 Then Exit Do
+                red = poslano.Dequeue()
+                Continue Do
+            End If
             Dim naredba = redom.Dequeue()
             Try
                 If naredbe.ContainsKey(naredba) Then
