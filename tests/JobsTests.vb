@@ -174,4 +174,22 @@ Public Class JobsTests
             Assert.False(mijenjaj(btr.First()))
         Next
     End Sub
+    <Fact>
+    Public Sub Form1_imports_the_sign_list_chosen_in_the_file_dialog()
+        Dim popis = Path.Combine(Path.GetTempPath(), "popis_test.csv")
+        File.WriteAllText(popis, "120,A01,Desno,U    smjeru" & vbLf & vbLf & "bez zareza" & vbLf & "260,.5,Lijevo,Suprotno" & vbLf)
+        Dim f As New Form1
+        Dim sat As New Timer With {.Interval = 200}
+        ' Answers Mono's file dialog as a user would: types the name and clicks Open.
+        AddHandler sat.Tick, Sub()
+                                 sat.Stop()
+                                 Dim polje = Function(ime As String) GetType(FileDialog).GetField(ime, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f.OpenFileDialog1)
+                                 CType(polje("fileNameComboBox"), ComboBox).Text = popis
+                                 CType(polje("openSaveButton"), Button).PerformClick()
+                             End Sub
+        sat.Start()
+        Klikni(f, "Button5")
+        Assert.Equal({"120|A01|Desno|U smjeru", "260|0.5|Lijevo|Suprotno"},
+                     f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text))))
+    End Sub
 End Class
