@@ -1,5 +1,5 @@
 ' Stand-in for the host's Autodesk.AutoCAD.Windows: a palette set is a panel docked at the left of
-' the host's main window (or its own window where there is none).
+' the host's main window (or its own window where there is none), widened by dragging its edge.
 Imports System.Drawing
 Imports System.Windows.Forms
 
@@ -42,6 +42,7 @@ Namespace Autodesk.AutoCAD.Windows
                 If value AndAlso panel.Parent Is Nothing Then
                     Dim host As Form = ApplicationServices.Core.Application.MainWindow
                     If host Is Nothing Then host = New Form With {.Text = Name}
+                    host.Controls.Add(New Splitter With {.Dock = DockStyle.Left})
                     host.Controls.Add(panel)
                     host.Show()
                 End If
