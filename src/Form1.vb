@@ -63,6 +63,9 @@ Public Class Form1
                 Dim TextLine As String
 
                 Dim objReader As New System.IO.StreamReader(OpenFileDialog1.FileName)
+                ' A file that cannot be opened, e.g. one locked by another program, leaves the
+                ' reader unset and the list empty.
+                If objReader Is Nothing Then Exit Sub
                 ' Peek returns -1 at the end of the stream, so reading continues through the last
                 ' line, including one without a trailing line break.
                 Do While objReader.Peek() >= 0
@@ -79,8 +82,8 @@ Public Class Form1
                     End If
 
                     ' Splits on every comma with no quoting rules, so a comma inside a sign name
-                    ' would shift the later fields.
-                    Dim separator As String() = TextLine.Split(New Char() {","c})
+                    ' would shift the later fields; fields missing at the end read as empty.
+                    Dim separator As String() = (TextLine & ",,,").Split(New Char() {","c})
 
                     Dim lvitem As New ListViewItem
 
@@ -177,9 +180,10 @@ Public Class Form1
 
                 objPolyline.SetDatabaseDefaults(dbData)
 
-                ' The status of this first prompt is not checked; its Value is used whatever the
-                ' user did.
-                Dim currentPoint3d As Point3d = con.GetPoint("" & vbLf & "Oznaci prvu tocku: ").Value
+                ' Any reply to this first prompt other than a point, such as Esc, builds nothing.
+                Dim prviRes As PromptPointResult = con.GetPoint("" & vbLf & "Oznaci prvu tocku: ")
+                If prviRes.Status <> PromptStatus.OK Then Exit Try
+                Dim currentPoint3d As Point3d = prviRes.Value
                 pt3DtoPoly2D.Add(currentPoint3d)
 
                 Do
@@ -233,13 +237,14 @@ Public Class Form1
             Catch ex As Exception
 
 
+                con.WriteMessage(vbLf & ex.Message)
             End Try
 
 
         End Using ' just to DISPOSE 
 
 
-        ' Reached even after an exception, because the Catch swallows it.
+        ' Reached even after an exception, because the Catch only reports it.
         Me.Show()
     End Sub
 
@@ -500,12 +505,15 @@ Public Class Form1
 
             Case PromptStatus.Cancel
 
+                Me.Show()
                 Return
             Case PromptStatus.Error
 
+                Me.Show()
                 Return
             Case PromptStatus.None
 
+                Me.Show()
                 Return
         End Select
 
@@ -529,11 +537,11 @@ Public Class Form1
         ' '0' marks that no file path was found.
         Dim blok_path As String = "0"
 
-        ' The first item whose text contains the block name anywhere wins, so 'PZ_A1' also matches
-        ' an item containing 'PZ_A10' if that item comes first.
+        ' The first item whose file name, without its extension, is the block name wins, so
+        ' 'PZ_A1' does not match 'PZ_A10.dwg'.
         For i = 0 To mypalleteWD.ListBox1.Items.Count - 1
 
-            If mypalleteWD.ListBox1.Items(i).ToString.Contains(naziv_bloka) Then
+            If SymbolUtilityServices.GetBlockNameFromInsertPathName(mypalleteWD.ListBox1.Items(i).ToString) = naziv_bloka Then
                 blok_path = mypalleteWD.ListBox1.Items(i).ToString
                 Exit For
             End If

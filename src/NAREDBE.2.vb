@@ -50,7 +50,7 @@ End Sub
 <Autodesk.AutoCAD.Runtime.CommandMethod("ZNAKOVICP1")> _
 Public Shared Sub ZNAKOVICP1()
         On Error Resume Next
-        If m_ps.Visible = True Then
+        If m_ps IsNot Nothing AndAlso m_ps.Visible = True Then
         UserControl1.CRTAJ_BLOK()
         End If
     End Sub

@@ -61,12 +61,12 @@ Public Class NAREDBE
         Do While (objReader.Peek() >= 0)
             _Line = objReader.ReadLine
 
-            ' Lines with no comma are skipped; any other line must have at least four fields,
-            ' since fields 0 to 3 are read.
+            ' Lines with no comma are skipped; on any other line fields 0 to 3 are read, and
+            ' those missing at the end read as empty.
             If InStr(1, _Line, ",") = 0 Then
             Else
 
-                Dim PARAMETRI() As String = _Line.Split(",") ' dijeli string u polja
+                Dim PARAMETRI() As String = (_Line & ",,,").Split(",") ' dijeli string u polja
 
                 If PARAMETRI(1) = "" Then PARAMETRI(1) = "0"
                 If PARAMETRI(2) = "" Then PARAMETRI(2) = "0"

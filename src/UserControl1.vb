@@ -31,6 +31,7 @@ Public Class UserControl1
                 Dim id As ObjectId = db.Insert(blockName, localDb, True)
                 If (id.IsNull) Then
                     ed.WriteMessage(vbLf & "Failed to insert block")
+                    Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("INSUNITS", system_jedinica)
                     Return
                 End If
                 Dim btr As BlockTableRecord = CType(tr.GetObject(db.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
@@ -317,7 +318,7 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = my_input.Split(","c)
+                Dim nizzz As String() = (my_input & ",,,").Split(","c)
                 If nizzz(1) = "" Then
                     nizzz(1) = "0"
                 End If
@@ -372,7 +373,7 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = my_input.Split(","c)
+                Dim nizzz As String() = (my_input & ",,,").Split(","c)
                 If nizzz(1) = "" Then
                     nizzz(1) = "0"
                 End If
@@ -427,7 +428,7 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = my_input.Split(","c)
+                Dim nizzz As String() = (my_input & ",,,").Split(","c)
                 If nizzz(1) = "" Then
                     nizzz(1) = "0"
                 End If
@@ -482,7 +483,7 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = my_input.Split(","c)
+                Dim nizzz As String() = (my_input & ",,,").Split(","c)
                 If nizzz(1) = "" Then
                     nizzz(1) = "0"
                 End If
@@ -537,7 +538,7 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = my_input.Split(","c)
+                Dim nizzz As String() = (my_input & ",,,").Split(","c)
                 If nizzz(1) = "" Then
                     nizzz(1) = "0"
                 End If

@@ -174,13 +174,9 @@ Public Class JobsTests
             Assert.False(mijenjaj(btr.First()))
         Next
     End Sub
-    <Fact>
-    Public Sub Form1_imports_the_sign_list_chosen_in_the_file_dialog()
-        Dim popis = Path.Combine(Path.GetTempPath(), "popis_test.csv")
-        File.WriteAllText(popis, "120,A01,Desno,U    smjeru" & vbLf & vbLf & "bez zareza" & vbLf & "260,.5,Lijevo,Suprotno" & vbLf)
-        Dim f As New Form1
+    ''' <summary>Answers Mono's file dialog as a user would: types the name and clicks Open.</summary>
+    Private Shared Sub Uvezi(f As Form1, popis As String)
         Dim sat As New Timer With {.Interval = 200}
-        ' Answers Mono's file dialog as a user would: types the name and clicks Open.
         AddHandler sat.Tick, Sub()
                                  sat.Stop()
                                  Dim polje = Function(ime As String) GetType(FileDialog).GetField(ime, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f.OpenFileDialog1)
@@ -189,7 +185,21 @@ Public Class JobsTests
                              End Sub
         sat.Start()
         Klikni(f, "Button5")
-        Assert.Equal({"120|A01|Desno|U smjeru", "260|0.5|Lijevo|Suprotno"},
+    End Sub
+
+    <Fact>
+    Public Sub Form1_imports_the_sign_list_chosen_in_the_file_dialog()
+        Dim popis = Path.Combine(Path.GetTempPath(), "popis_test.csv")
+        File.WriteAllText(popis, "120,A01,Desno,U    smjeru" & vbLf & vbLf & "bez zareza" & vbLf & "260,.5,Lijevo,Suprotno" & vbLf & "300,A02" & vbLf)
+        Dim f As New Form1
+        Uvezi(f, popis)
+        ' A short row gets empty side and facing, which Button2 reads as the defaults.
+        Assert.Equal({"120|A01|Desno|U smjeru", "260|0.5|Lijevo|Suprotno", "300|A02||"},
                      f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text))))
+        ' A file that another program holds locked is not read, and the handler returns.
+        Using zakljucano As New FileStream(popis, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            Uvezi(f, popis)
+        End Using
+        Assert.Empty(f.ListView1.Items)
     End Sub
 End Class
