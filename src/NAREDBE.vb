@@ -43,12 +43,14 @@ Public Class NAREDBE
             m_ps.Add("ZNAKOVI Palette", mypalleteWD)
             m_ps.Visible = True
             m_ps.Dock = DockSides.Left
-            ' The grid is filled only when the palette is first created; later runs keep the rows
-            ' already loaded.
             Call popuni_datagrid()
         Else
             m_ps.Visible = True
             m_ps.Dock = DockSides.Left
+            ' A category button may have pointed the folder elsewhere: the first category is
+            ' loaded again, as on the first run.
+            Putanja_Glavnog_Foldera = Registry.GetValue("HKEY_CURRENT_USER\Software\Znakovi", "Putanja", Nothing) + "A_ZNAKOVI\"
+            Call popuni_datagrid()
         End If
 
         Dim putanja1 As String

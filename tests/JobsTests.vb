@@ -42,7 +42,9 @@ Public Class JobsTests
 
     <Fact>
     Public Sub Palette_command_loads_the_first_category_and_runs_again()
+        mypalleteWD.Button5.PerformClick()
         Program.Izvrsi("ZNAKOVICP")
+        Assert.Equal("PZ_A01", mypalleteWD.DataGridView1.Rows(0).Cells(1).Value)
         Assert.True(NAREDBE.m_ps.Visible)
         Assert.Equal({"A01", "A02", "A03"}, LISTA_IME)
         Assert.Equal("900", mypalleteWD.TextBox1.Text)
