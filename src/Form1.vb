@@ -85,7 +85,7 @@ Public Class Form1
                     ' would shift the later fields; fields missing at the end read as empty.
                     Dim separator As String() = (TextLine & ",,,").Split(New Char() {","c})
 
-                    Dim lvitem As New ListViewItem
+                    Dim lvitem As ListViewItem
 
                     ' The item is added before fields 1 to 3 are touched; Button2 later converts
                     ' this text to Double.
@@ -553,8 +553,6 @@ Public Class Form1
         If blok_path = "0" Then
         Else
 
-            Dim ime_bloka As String = naziv_bloka
-
             Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
             Dim ed As Editor = doc.Editor
@@ -574,18 +572,18 @@ Public Class Form1
                     ReferencedDwgID = db.Insert(blok_path, ReferencedDB, True)
 
                     ' db.Insert above runs on every call, before the existence check; the branch
-                    ' below decides whether that new definition or an existing one named ime_bloka
+                    ' below decides whether that new definition or an existing one named naziv_bloka
                     ' is referenced.
                     Using transaction As Transaction = doc.TransactionManager.StartTransaction()
 
                         Dim blockTbl As BlockTable = CType(transaction.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
 
                         ' Check if the block definition already exists
-                        If blockTbl.Has(ime_bloka) = True Then
+                        If blockTbl.Has(naziv_bloka) = True Then
 
                             ' An existing definition with exactly this name is reused, and its
                             ' reference goes into model space.
-                            Dim btrId As ObjectId = blockTbl(ime_bloka)
+                            Dim btrId As ObjectId = blockTbl(naziv_bloka)
 
                             ' Now add a BlockReference for the block to the drawing 
                             Dim br As BlockReference = New BlockReference(pozicija, btrId)
@@ -722,9 +720,9 @@ Public Class Form1
                         Dim ReferencedDwgBTR As BlockTableRecord = CType(ReferencedDwgID.GetObject(OpenMode.ForWrite), BlockTableRecord)
                         ReferencedDwgBTR.UpgradeOpen()
 
-                        ' The definition just created from the file is renamed to ime_bloka, so
+                        ' The definition just created from the file is renamed to naziv_bloka, so
                         ' later calls find it with Has and take the reuse branch.
-                        ReferencedDwgBTR.Name = ime_bloka
+                        ReferencedDwgBTR.Name = naziv_bloka
                         ReferencedDwgBTR.DowngradeOpen()
 
                         Dim pronadjeniAttDef As AttributeDefinition
@@ -1097,7 +1095,6 @@ Public Class Form1
                         ' ending is cut, whatever it is.
                         imeClippedBloka_povrataka = separator(UBound(separator))
                         imeClippedBloka_povrataka = Strings.Left(imeClippedBloka_povrataka, imeClippedBloka_povrataka.Length - 4)
-                        imeClippedBloka_povrataka = imeClippedBloka_povrataka
 
                     End If
 

@@ -80,16 +80,11 @@ Module Module1
         mypalleteWD.DataGridView1.RowTemplate.Height = 70
         mypalleteWD.ListBox1.Items.Clear()
 
-        Dim lista_direktorija As String
-        lista_direktorija = Putanja_Glavnog_Foldera
-
         ' A file path leaves the palette empty; a path that does not exist adds nothing either.
-        If System.IO.File.Exists(lista_direktorija) Then
+        If System.IO.File.Exists(Putanja_Glavnog_Foldera) Then
             Exit Sub
-        ElseIf System.IO.Directory.Exists(lista_direktorija) Then
-            Dim root As String
-            root = lista_direktorija
-            Call ThumbnailReader.ProcessDirectory(root)
+        ElseIf System.IO.Directory.Exists(Putanja_Glavnog_Foldera) Then
+            Call ThumbnailReader.ProcessDirectory(Putanja_Glavnog_Foldera)
         End If
 
     End Sub

@@ -43,9 +43,7 @@ Public Class UserControl1
                 identifikator = 0
                 br.Rotation = 0
                 Dim ben As New insertBlock(br)
-                Dim ed1 As Editor
-                ed1 = doc.Editor
-                ed1.Drag(ben)
+                ed.Drag(ben)
                 If identifikator = 0 Then
                     tr.Dispose()
                     Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("INSUNITS", system_jedinica)
@@ -75,8 +73,6 @@ Public Class UserControl1
                                 AttRef.FieldLength = AttDef.FieldLength
                                 If sack = 0 Then
                                     AttRef.TextString = nasli_sifru
-                                Else
-                                    AttRef.TextString = AttRef.TextString
                                 End If
                                 AttRef.AdjustAlignment(db)
                                 ar.AppendAttribute(AttRef)
@@ -95,18 +91,18 @@ Public Class UserControl1
     End Sub
 
     Private Sub DataGridView1_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellContentClick
-        Dim index As Integer = DataGridView1.CurrentRow.Index.ToString
+        Dim index As Integer = DataGridView1.CurrentRow.Index
         Index_reda = index
     End Sub
 
     Private Sub DataGridView1_CellContentDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellContentDoubleClick
-        Dim index As Integer = DataGridView1.CurrentRow.Index.ToString
+        Dim index As Integer = DataGridView1.CurrentRow.Index
         Index_reda = index
     End Sub
 
     Private Sub DataGridView1_SelectionChanged(sender As Object, e As EventArgs) Handles DataGridView1.SelectionChanged
         On Error Resume Next
-        Dim index As Integer = DataGridView1.CurrentRow.Index.ToString
+        Dim index As Integer = DataGridView1.CurrentRow.Index
         Index_reda = index
         Label1.Text = DataGridView1.Rows(index).Cells(1).Value.ToString
         Dim pozicija As String = Mid(Label1.Text, 4, 3)
