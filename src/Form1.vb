@@ -83,55 +83,55 @@ Public Class Form1
 
                     ' Splits on every comma with no quoting rules, so a comma inside a sign name
                     ' would shift the later fields; fields missing at the end read as empty.
-                    Dim separator As String() = (TextLine & ",,,").Split(New Char() {","c})
+                    Dim polja As String() = (TextLine & ",,,").Split(New Char() {","c})
 
                     Dim lvitem As ListViewItem
 
                     ' The item is added before fields 1 to 3 are touched; Button2 later converts
                     ' this text to Double.
-                    lvitem = ListView1.Items.Add(separator(0))
+                    lvitem = ListView1.Items.Add(polja(0))
 
                     ' A field starting with a dot gets a leading zero and loses all its spaces,
                     ' e.g. '.5' becomes '0.5'; a field not starting with a dot keeps its spaces.
-                    If Strings.Left(separator(1).ToString(), 1) = "." Then
-                        separator(1) = "0" & separator(1)
-                        separator(1) = separator(1).Replace(" ", "")
+                    If Strings.Left(polja(1).ToString(), 1) = "." Then
+                        polja(1) = "0" & polja(1)
+                        polja(1) = polja(1).Replace(" ", "")
                     End If
                     ' A field starting with '-.' gets a zero after the minus: the first character,
                     ' then '0', then all but the first character, so '-.25' becomes '-0.25'.
-                    If Strings.Left(separator(1).ToString(), 2) = "-." Then
-                        separator(1) = Strings.Left(separator(1).ToString(), 1) & "0" & Strings.Right(separator(1), separator(1).Length - 1)
-                        separator(1) = separator(1).Replace(" ", "")
+                    If Strings.Left(polja(1).ToString(), 2) = "-." Then
+                        polja(1) = Strings.Left(polja(1).ToString(), 1) & "0" & Strings.Right(polja(1), polja(1).Length - 1)
+                        polja(1) = polja(1).Replace(" ", "")
                     End If
 
                     ' Same repair for field 2, the side text that Button2 compares with 'Lijevo'
                     ' and 'Desno'.
-                    If Strings.Left(separator(2).ToString(), 1) = "." Then
-                        separator(2) = "0" & separator(2)
-                        separator(2) = separator(2).Replace(" ", "")
+                    If Strings.Left(polja(2).ToString(), 1) = "." Then
+                        polja(2) = "0" & polja(2)
+                        polja(2) = polja(2).Replace(" ", "")
                     End If
-                    If Strings.Left(separator(2).ToString(), 2) = "-." Then
-                        separator(2) = Strings.Left(separator(2).ToString(), 1) & "0" & Strings.Right(separator(2), separator(2).Length - 1)
-                        separator(2) = separator(2).Replace(" ", "")
+                    If Strings.Left(polja(2).ToString(), 2) = "-." Then
+                        polja(2) = Strings.Left(polja(2).ToString(), 1) & "0" & Strings.Right(polja(2), polja(2).Length - 1)
+                        polja(2) = polja(2).Replace(" ", "")
                     End If
 
                     ' Same repair for field 3, the facing text that Button2 compares with 'U
                     ' smjeru', 'Suprotno' and 'Prikljucak'; those values keep their inner space
                     ' because the repair runs only on a leading dot.
-                    If Strings.Left(separator(3).ToString(), 1) = "." Then
-                        separator(3) = "0" & separator(3)
-                        separator(3) = separator(3).Replace(" ", "")
+                    If Strings.Left(polja(3).ToString(), 1) = "." Then
+                        polja(3) = "0" & polja(3)
+                        polja(3) = polja(3).Replace(" ", "")
                     End If
-                    If Strings.Left(separator(3).ToString(), 2) = "-." Then
-                        separator(3) = Strings.Left(separator(3).ToString(), 1) & "0" & Strings.Right(separator(3), separator(3).Length - 1)
-                        separator(3) = separator(3).Replace(" ", "")
+                    If Strings.Left(polja(3).ToString(), 2) = "-." Then
+                        polja(3) = Strings.Left(polja(3).ToString(), 1) & "0" & Strings.Right(polja(3), polja(3).Length - 1)
+                        polja(3) = polja(3).Replace(" ", "")
                     End If
 
                     ' Sub-item order must match what Button2 reads: index 1 sign name, 2 side, 3
                     ' facing.
-                    lvitem.SubItems.Add(separator(1))
-                    lvitem.SubItems.Add(separator(2))
-                    lvitem.SubItems.Add(separator(3))
+                    lvitem.SubItems.Add(polja(1))
+                    lvitem.SubItems.Add(polja(2))
+                    lvitem.SubItems.Add(polja(3))
 
                 Loop
 
@@ -321,7 +321,7 @@ Public Class Form1
                             ' Target distance from the start of the axis: row chainage minus the
                             ' start-chainage field, e.g. 350 with start 100 gives 250. The text
                             ' conversion uses the current culture's decimal separator.
-                            Dim længde1 As Double = CType(ListView1.Items(iitems).SubItems(0).Text, Double) - CType(NumericUpDown1.Value, Double)
+                            Dim duzina1 As Double = CType(ListView1.Items(iitems).SubItems(0).Text, Double) - CType(NumericUpDown1.Value, Double)
 
                             pt1_Global = New Point2d(0.0, 0.0)
                             pt2_Global = New Point2d(0.0, 0.0)
@@ -337,26 +337,26 @@ Public Class Form1
 
                             ' Walks the segments in vertex order until mBrojac marks the row as
                             ' placed; later iterations then do nothing.
-                            For qqq As Integer = 1 To BrojVertexPline - 1
+                            For segment As Integer = 1 To BrojVertexPline - 1
                                 '--------------------------------------------------------------------------------------
                                 If mBrojac = 0 Then
 
-                                    pt1_Global = objPolyline.GetPoint2dAt(qqq - 1) 'pline_start
-                                    pt2_Global = objPolyline.GetPoint2dAt(qqq) 'pline_end
+                                    pt1_Global = objPolyline.GetPoint2dAt(segment - 1) 'pline_start
+                                    pt2_Global = objPolyline.GetPoint2dAt(segment) 'pline_end
 
-                                    Dim pochar2 As Double
-                                    pochar2 = Math.Pow((pt1_Global.X - pt2_Global.X), 2)
-                                    Dim pocharY2 As Double
-                                    pocharY2 = Math.Pow((pt1_Global.Y - pt2_Global.Y), 2)
+                                    Dim kvadrat_dx As Double
+                                    kvadrat_dx = Math.Pow((pt1_Global.X - pt2_Global.X), 2)
+                                    Dim kvadrat_dy As Double
+                                    kvadrat_dy = Math.Pow((pt1_Global.Y - pt2_Global.Y), 2)
 
-                                    Dim dlzka_korak12 As Double
+                                    Dim duzina_segmenta As Double
 
-                                    dlzka_korak12 = Math.Sqrt(pochar2 + pocharY2)
+                                    duzina_segmenta = Math.Sqrt(kvadrat_dx + kvadrat_dy)
 
                                     ' Each segment length is rounded to two decimals before
                                     ' summing, so the running total can differ from the true
                                     ' length by up to 0.005 per segment.
-                                    NjenaDuzina = Math.Round(dlzka_korak12, 2)
+                                    NjenaDuzina = Math.Round(duzina_segmenta, 2)
 
                                     ' djid keeps the distance at this segment's start, id the
                                     ' distance at its end.
@@ -368,7 +368,7 @@ Public Class Form1
                                     ' 120, then 250 <= 320, so the second segment is used. A
                                     ' target past the total length matches no segment and the row
                                     ' draws nothing; a negative target matches the first segment.
-                                    If længde1 <= id Then
+                                    If duzina1 <= id Then
                                         Dim pozicija As New Point3d(pt1_Global.X, pt1_Global.Y, 0.0)
                                         Dim pozicija2 As New Point3d(pt2_Global.X, pt2_Global.Y, 0.0)
 
@@ -383,7 +383,7 @@ Public Class Form1
                                         ' the example; djid2 took ostatak2's earlier value, which
                                         ' for this row is still 0 because this branch runs once
                                         ' per row.
-                                        ostatak2 = længde1 - djid
+                                        ostatak2 = duzina1 - djid
 
                                         ' PolarPoint gets the segment start, the segment direction
                                         ' and the distance; if it returns Nothing the base point
@@ -468,14 +468,14 @@ Public Class Form1
 
                                         ' Create, configure and add a line
                                         ' to the DB and database model-space
-                                        Dim oLineeee As New Line(pozicijatip0D, pozicijatip90D)
+                                        Dim linija As New Line(pozicijatip0D, pozicijatip90D)
                                         ' The line runs from the axis point to the offset point
                                         ' and always goes into model space.
-                                        oLineeee.SetDatabaseDefaults(db)
-                                        modelSpace.AppendEntity(oLineeee)
+                                        linija.SetDatabaseDefaults(db)
+                                        modelSpace.AppendEntity(linija)
 
                                         ' Tell the database about the new Line
-                                        tr.AddNewlyCreatedDBObject(oLineeee, True)
+                                        tr.AddNewlyCreatedDBObject(linija, True)
 
 
                                         ' Block name is 'PZ_' followed by the sign name; the block
@@ -695,8 +695,8 @@ Public Class Form1
                                 ' The rotation axis is the current UCS Z axis through
                                 ' tocka_rotacije, so in a tilted UCS the block turns about that
                                 ' tilted axis.
-                                Dim MMMUCS = doc.Editor.CurrentUserCoordinateSystem
-                                Dim trueUCS1 = MMMUCS.CoordinateSystem3d
+                                Dim trenutniUCS = doc.Editor.CurrentUserCoordinateSystem
+                                Dim trueUCS1 = trenutniUCS.CoordinateSystem3d
 
                                 ' TransformBy on a block reference also moves its attribute
                                 ' references, which is why this comes after they are appended.
@@ -833,8 +833,8 @@ Public Class Form1
                                     Next
 
 
-                                    Dim MMMUCS = doc.Editor.CurrentUserCoordinateSystem
-                                    Dim trueUCS1 = MMMUCS.CoordinateSystem3d
+                                    Dim trenutniUCS = doc.Editor.CurrentUserCoordinateSystem
+                                    Dim trueUCS1 = trenutniUCS.CoordinateSystem3d
 
                                     ' originalni brojevi
                                     br.TransformBy(Matrix3d.Rotation(rotacija, trueUCS1.Zaxis, tocka_rotacije))
@@ -1056,10 +1056,10 @@ Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Inserts the drawing file at path ime_bloka as a block named after the file, then places one
+    ''' Inserts the drawing file at path putanja_bloka as a block named after the file, then places one
     ''' reference to it at insertna_tocka with rotation rotacija in the current space.
     ''' </summary>
-    Public Sub Insert_blok_konverzija(ime_bloka As String, insertna_tocka As Point3d, rotacija As Double)
+    Public Sub Insert_blok_konverzija(putanja_bloka As String, insertna_tocka As Point3d, rotacija As Double)
 
         ' Errors do not leave the method; each failing statement is skipped and the next runs, so
         ' INSUNITS is still restored at the end.
@@ -1080,7 +1080,7 @@ Public Class Form1
                 'ovdje trebamo definirati put i naziv
 
 
-                ReferencedDB.ReadDwgFile(ime_bloka, IO.FileShare.Read, True, "")
+                ReferencedDB.ReadDwgFile(putanja_bloka, IO.FileShare.Read, True, "")
                 'Use Database.Insert to add Referenced Database to ReferencedDwgID
 
                 Using tr As Transaction = doc.TransactionManager.StartTransaction()
@@ -1088,12 +1088,12 @@ Public Class Form1
                     Dim imeClippedBloka_povrataka As String = ""
 
                     If imeClippedBloka_povrataka = "" Then
-                        Dim separator As String() = ime_bloka.Split(New Char() {"\"c})
+                        Dim dijelovi As String() = putanja_bloka.Split(New Char() {"\"c})
 
                         ' Block name is the last backslash-separated part minus its last four
                         ' characters, e.g. 'znakovi\PZ_A1.dwg' gives 'PZ_A1'; any four-character
                         ' ending is cut, whatever it is.
-                        imeClippedBloka_povrataka = separator(UBound(separator))
+                        imeClippedBloka_povrataka = dijelovi(UBound(dijelovi))
                         imeClippedBloka_povrataka = Strings.Left(imeClippedBloka_povrataka, imeClippedBloka_povrataka.Length - 4)
 
                     End If

@@ -53,7 +53,7 @@ Public Class UserControl1
                 Using btr1 As BlockTableRecord = CType(br.BlockTableRecord.GetObject(OpenMode.ForRead),
                                   BlockTableRecord)
                     Dim ar As AttributeCollection = br.AttributeCollection
-                    Dim sack As Integer = 0
+                    Dim broj_atributa As Integer = 0
                     For Each oid As ObjectId In btr1
                         Dim Temp As Entity = oid.GetObject(OpenMode.ForRead)
                         If TypeOf (Temp) Is AttributeDefinition Then
@@ -71,14 +71,14 @@ Public Class UserControl1
                                 AttRef.Position = AttDef.Position + ins_TOCKA.GetAsVector()
                                 AttRef.Tag = AttDef.Tag
                                 AttRef.FieldLength = AttDef.FieldLength
-                                If sack = 0 Then
+                                If broj_atributa = 0 Then
                                     AttRef.TextString = nasli_sifru
                                 End If
                                 AttRef.AdjustAlignment(db)
                                 ar.AppendAttribute(AttRef)
                                 tr.AddNewlyCreatedDBObject(AttRef, True)
                             End If
-                            sack = sack + 1
+                            broj_atributa = broj_atributa + 1
                         End If
                     Next
                 End Using
@@ -314,24 +314,24 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = (my_input & ",,,").Split(","c)
-                If nizzz(1) = "" Then
-                    nizzz(1) = "0"
+                Dim parametri As String() = (my_input & ",,,").Split(","c)
+                If parametri(1) = "" Then
+                    parametri(1) = "0"
                 End If
-                If nizzz(2) = "" Then
-                    nizzz(2) = "0"
+                If parametri(2) = "" Then
+                    parametri(2) = "0"
                 End If
-                If nizzz(3) = "" Then
-                    nizzz(3) = "0"
+                If parametri(3) = "" Then
+                    parametri(3) = "0"
                 End If
-                nizzz(1) = nizzz(1).Replace("$", ",")
-                nizzz(2) = nizzz(2).Replace("$", ",")
-                nizzz(3) = nizzz(3).Replace("$", ",")
+                parametri(1) = parametri(1).Replace("$", ",")
+                parametri(2) = parametri(2).Replace("$", ",")
+                parametri(3) = parametri(3).Replace("$", ",")
 
-                LISTA_IME.Add(nizzz(0))
-                LISTA_A.Add(nizzz(1))
-                LISTA_B.Add(nizzz(2))
-                LISTA_C.Add(nizzz(3))
+                LISTA_IME.Add(parametri(0))
+                LISTA_A.Add(parametri(1))
+                LISTA_B.Add(parametri(2))
+                LISTA_C.Add(parametri(3))
             End If
         End While
         fileReader.Close()
@@ -369,24 +369,24 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = (my_input & ",,,").Split(","c)
-                If nizzz(1) = "" Then
-                    nizzz(1) = "0"
+                Dim parametri As String() = (my_input & ",,,").Split(","c)
+                If parametri(1) = "" Then
+                    parametri(1) = "0"
                 End If
-                If nizzz(2) = "" Then
-                    nizzz(2) = "0"
+                If parametri(2) = "" Then
+                    parametri(2) = "0"
                 End If
-                If nizzz(3) = "" Then
-                    nizzz(3) = "0"
+                If parametri(3) = "" Then
+                    parametri(3) = "0"
                 End If
-                nizzz(1) = nizzz(1).Replace("$", ",")
-                nizzz(2) = nizzz(2).Replace("$", ",")
-                nizzz(3) = nizzz(3).Replace("$", ",")
+                parametri(1) = parametri(1).Replace("$", ",")
+                parametri(2) = parametri(2).Replace("$", ",")
+                parametri(3) = parametri(3).Replace("$", ",")
 
-                LISTA_IME.Add(nizzz(0))
-                LISTA_A.Add(nizzz(1))
-                LISTA_B.Add(nizzz(2))
-                LISTA_C.Add(nizzz(3))
+                LISTA_IME.Add(parametri(0))
+                LISTA_A.Add(parametri(1))
+                LISTA_B.Add(parametri(2))
+                LISTA_C.Add(parametri(3))
             End If
         End While
         fileReader.Close()
@@ -424,24 +424,24 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = (my_input & ",,,").Split(","c)
-                If nizzz(1) = "" Then
-                    nizzz(1) = "0"
+                Dim parametri As String() = (my_input & ",,,").Split(","c)
+                If parametri(1) = "" Then
+                    parametri(1) = "0"
                 End If
-                If nizzz(2) = "" Then
-                    nizzz(2) = "0"
+                If parametri(2) = "" Then
+                    parametri(2) = "0"
                 End If
-                If nizzz(3) = "" Then
-                    nizzz(3) = "0"
+                If parametri(3) = "" Then
+                    parametri(3) = "0"
                 End If
-                nizzz(1) = nizzz(1).Replace("$", ",")
-                nizzz(2) = nizzz(2).Replace("$", ",")
-                nizzz(3) = nizzz(3).Replace("$", ",")
+                parametri(1) = parametri(1).Replace("$", ",")
+                parametri(2) = parametri(2).Replace("$", ",")
+                parametri(3) = parametri(3).Replace("$", ",")
 
-                LISTA_IME.Add(nizzz(0))
-                LISTA_A.Add(nizzz(1))
-                LISTA_B.Add(nizzz(2))
-                LISTA_C.Add(nizzz(3))
+                LISTA_IME.Add(parametri(0))
+                LISTA_A.Add(parametri(1))
+                LISTA_B.Add(parametri(2))
+                LISTA_C.Add(parametri(3))
             End If
         End While
         fileReader.Close()
@@ -479,24 +479,24 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = (my_input & ",,,").Split(","c)
-                If nizzz(1) = "" Then
-                    nizzz(1) = "0"
+                Dim parametri As String() = (my_input & ",,,").Split(","c)
+                If parametri(1) = "" Then
+                    parametri(1) = "0"
                 End If
-                If nizzz(2) = "" Then
-                    nizzz(2) = "0"
+                If parametri(2) = "" Then
+                    parametri(2) = "0"
                 End If
-                If nizzz(3) = "" Then
-                    nizzz(3) = "0"
+                If parametri(3) = "" Then
+                    parametri(3) = "0"
                 End If
-                nizzz(1) = nizzz(1).Replace("$", ",")
-                nizzz(2) = nizzz(2).Replace("$", ",")
-                nizzz(3) = nizzz(3).Replace("$", ",")
+                parametri(1) = parametri(1).Replace("$", ",")
+                parametri(2) = parametri(2).Replace("$", ",")
+                parametri(3) = parametri(3).Replace("$", ",")
 
-                LISTA_IME.Add(nizzz(0))
-                LISTA_A.Add(nizzz(1))
-                LISTA_B.Add(nizzz(2))
-                LISTA_C.Add(nizzz(3))
+                LISTA_IME.Add(parametri(0))
+                LISTA_A.Add(parametri(1))
+                LISTA_B.Add(parametri(2))
+                LISTA_C.Add(parametri(3))
             End If
         End While
         fileReader.Close()
@@ -534,24 +534,24 @@ Public Class UserControl1
             my_input = fileReader.ReadLine
             If InStr(1, my_input, ",", CompareMethod.Binary) = 0 Then
             Else
-                Dim nizzz As String() = (my_input & ",,,").Split(","c)
-                If nizzz(1) = "" Then
-                    nizzz(1) = "0"
+                Dim parametri As String() = (my_input & ",,,").Split(","c)
+                If parametri(1) = "" Then
+                    parametri(1) = "0"
                 End If
-                If nizzz(2) = "" Then
-                    nizzz(2) = "0"
+                If parametri(2) = "" Then
+                    parametri(2) = "0"
                 End If
-                If nizzz(3) = "" Then
-                    nizzz(3) = "0"
+                If parametri(3) = "" Then
+                    parametri(3) = "0"
                 End If
-                nizzz(1) = nizzz(1).Replace("$", ",")
-                nizzz(2) = nizzz(2).Replace("$", ",")
-                nizzz(3) = nizzz(3).Replace("$", ",")
+                parametri(1) = parametri(1).Replace("$", ",")
+                parametri(2) = parametri(2).Replace("$", ",")
+                parametri(3) = parametri(3).Replace("$", ",")
 
-                LISTA_IME.Add(nizzz(0))
-                LISTA_A.Add(nizzz(1))
-                LISTA_B.Add(nizzz(2))
-                LISTA_C.Add(nizzz(3))
+                LISTA_IME.Add(parametri(0))
+                LISTA_A.Add(parametri(1))
+                LISTA_B.Add(parametri(2))
+                LISTA_C.Add(parametri(3))
             End If
         End While
         fileReader.Close()
