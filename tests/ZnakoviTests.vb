@@ -1,4 +1,4 @@
-' The add-in's jobs as the host stand-in runs them, on the sample sign folders in stubs/samples.
+' The add-in's commands and forms as the host stand-in runs them, on the sample sign folders in stubs/samples.
 Imports System.IO
 Imports System.Reflection
 Imports Autodesk.AutoCAD.DatabaseServices
@@ -8,8 +8,8 @@ Imports Host
 Imports Xunit
 Imports Core = Autodesk.AutoCAD.ApplicationServices.Core
 
-Public Class JobsTests
-    Private Shared ReadOnly samples As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(JobsTests).Assembly.Location), "../../../../stubs/samples")) & "/"
+Public Class ZnakoviTests
+    Private Shared ReadOnly samples As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(ZnakoviTests).Assembly.Location), "../../../../stubs/samples")) & "/"
 
     Shared Sub New()
         Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\Znakovi", "Putanja", samples)
